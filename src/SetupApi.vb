@@ -19,6 +19,10 @@ Friend Enum SetupDiGetClassDevsFlags As Integer
   DeviceInterface = 16
 End Enum
 
+Friend Enum DiFunction As Integer
+  PropertyChange = &H12
+End Enum
+
 Friend Enum StateChangeAction As Integer
   Enable = 1
   Disable = 2

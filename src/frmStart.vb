@@ -21,7 +21,7 @@ Public Class frmStart
         Dim ret As Boolean = False
         Dim path As String = Application.StartupPath
         Dim go_path As String = ""
-        Dim location As Integer = InStrRev(path, "\")
+        Dim location As Integer = InStrRev(path, IO.Path.DirectorySeparatorChar)
         ' The companion program is looked for in a sibling folder of the startup folder. For
         ' example, "C:\Apps\TalvoLin" gives "C:\Apps\Lantevan Caliper Control\Lantevan Caliper
         ' Control.exe".
