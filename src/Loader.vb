@@ -237,6 +237,7 @@ Module Loader
                 sender.PortName = serialports(cmb.SelectedIndex).com
                 sender.BaudRate = baudrate
                 sender.Open()
+                raiseDataReceivedOnMono(sender)
             Catch ex As Exception
                 ' The match is on the exact message text, including its trailing line break. Any
                 ' other wording goes to the generic error box.
@@ -258,6 +259,28 @@ Module Loader
         End If
         Return sender.IsOpen
     End Function
+
+    ''' <summary>
+    ''' Mono's SerialPort never raises DataReceived. On Mono, while the port stays open, a background
+    ''' thread raises it whenever bytes are waiting, as Windows does.
+    ''' </summary>
+    Private Sub raiseDataReceivedOnMono(ByVal sender As SerialPort)
+        If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim raise = GetType(SerialPort).GetMethod("OnDataReceived", flags)
+        Dim args = Activator.CreateInstance(GetType(SerialDataReceivedEventArgs), flags, Nothing, New Object() {SerialData.Chars}, Nothing)
+        Dim poll As New Threading.Thread(Sub()
+                                              Do While sender.IsOpen
+                                                  Try
+                                                      If sender.BytesToRead > 0 Then raise.Invoke(sender, New Object() {args})
+                                                  Catch
+                                                  End Try
+                                                  Threading.Thread.Sleep(10)
+                                              Loop
+                                          End Sub)
+        poll.IsBackground = True
+        poll.Start()
+    End Sub
 
     Public Function searchAuditorCaliperSerialPort(ByVal friendlyName As String) As String
         Dim comPort As String = ""          ' return value

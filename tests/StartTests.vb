@@ -1,0 +1,17 @@
+Imports Microsoft.Win32
+
+
+Public Class StartTests
+    <Fact>
+    Public Sub StartWindowOpensWithDefaultSettingsWrittenOnFirstRun()
+        Dim start = StartProgram(firstRun:=True)
+        Assert.Empty(Errors)
+        Assert.Equal("Receive", OnUi(Function() start.btnReceive.Text))
+        Assert.Equal("2", LSettings.Language)
+        Assert.Equal("38400", LSettings.LoadingSpeed)
+        Dim key = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
+        Assert.Equal("0", Registry.GetValue(key, "defaultSettings", Nothing))
+        Assert.Equal("9600", Registry.GetValue(key, "ReceiveSpeed", Nothing))
+        Assert.Equal("*.pdf", Registry.GetValue(key, "Manual", Nothing))
+    End Sub
+End Class

@@ -1,0 +1,11 @@
+#!/usr/bin/env bash
+# Builds and runs all tests under Xvfb, with HOME and Mono's registry in fresh temporary folders, the
+# Mono config that lets SerialPort open a pty, paths with "\" mapped, and the single-byte Finnish
+# locale (Encoding.Default Windows-1252, as on Windows). As root: the tests link /dev/ttyUSB3.
+set -e
+cd "$(dirname "$0")"
+tmp=$(mktemp -d)
+mkdir -p "$tmp/home/.mono" "$tmp/registry"
+cp ../stubs/mono-config "$tmp/home/.mono/config"
+export HOME=$tmp/home MONO_REGISTRY_PATH=$tmp/registry MONO_IOMAP=all LANG=fi_FI
+xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test TalvoLin.Tests.vbproj "$@"
