@@ -259,7 +259,7 @@ Module HexToCaliper
                             stopTransfer = 2
                             MsgBox(Loader.LoadResString(316), MsgBoxStyle.Critical)
                         End If
-                        If ans = "1" Then setProgressBar(b, 100, True)
+                        If ans = "1" Then updateProgressBar(b, transferMax - transferCur, True)
                     End If
                     ' After a normal end without "5" records, 50 CRs are sent.
                     If gTransferType = 0 Then

@@ -267,7 +267,7 @@ Module Loader
     Private Sub raiseDataReceivedOnMono(ByVal sender As SerialPort)
         If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
         Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim raise = GetType(SerialPort).GetMethod("OnDataReceived", flags)
+        Dim raise = GetType(SerialPort).GetMethod("OnDataReceived", flags, Nothing, {GetType(SerialDataReceivedEventArgs)}, Nothing)
         Dim args = Activator.CreateInstance(GetType(SerialDataReceivedEventArgs), flags, Nothing, New Object() {SerialData.Chars}, Nothing)
         Dim poll As New Threading.Thread(Sub()
                                               Do While sender.IsOpen

@@ -16,7 +16,7 @@ exe=$repo/src/bin/Debug/net48/TalvoLin.exe
   dotnet build "$repo/src" -v q && dotnet build "$repo/stubs/Caliper" -v q; }
 mkdir -p "$run/home/.mono"
 cp "$repo/stubs/mono-config" "$run/home/.mono/config"
-socat pty,raw,echo=0,link=/dev/ttyUSB3 "pty,raw,echo=0,link=$run/caliper" &
+socat pty,rawer,echo=0,link=/dev/ttyUSB3 "pty,rawer,echo=0,link=$run/caliper" &
 socat_pid=$!
 for _ in $(seq 50); do [ -e "$run/caliper" ] && [ -e /dev/ttyUSB3 ] && break; sleep 0.1; done
 ln -sfn /dev/ttyUSB3 "$run/COM3"

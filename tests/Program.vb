@@ -120,6 +120,14 @@ Friend Module Program
         Return False
     End Function
 
+    ''' <summary>Types file into a file dialog's name box and presses Open or Save.</summary>
+    Public Function FileDialogAnswer(f As Form, file As String) As Boolean
+        Dim name = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+        If name Is Nothing Then Return False
+        name.Text = file
+        Return Press(f, "Open") OrElse Press(f, "Save")
+    End Function
+
     ''' <summary>Answers a message box with the button captioned button, keeping its text.</summary>
     Public Function AnswerMessage(button As String) As Func(Of String)
         Dim seen As String = Nothing
@@ -142,7 +150,7 @@ Public Class Caliper
     Public Sub New(ParamArray args As String())
         File.Delete(LogFile)
         Dim device = Path.Combine(RunFolder, "caliper")
-        socat = Process.Start("socat", "pty,raw,echo=0,link=/dev/ttyUSB3 pty,raw,echo=0,link=" & device)
+        socat = Process.Start("socat", "pty,rawer,echo=0,link=/dev/ttyUSB3 pty,rawer,echo=0,link=" & device)
         Dim until = DateTime.Now.AddSeconds(10)
         Do Until File.Exists(device) AndAlso File.Exists("/dev/ttyUSB3") OrElse DateTime.Now > until
             Thread.Sleep(50)
@@ -151,7 +159,20 @@ Public Class Caliper
         Thread.Sleep(500)
     End Sub
 
+    ''' <summary>What the stand-in has received, once the line has been quiet for 300 ms.</summary>
     Public ReadOnly Property Log As String
+        Get
+            Dim text = Received, before As String
+            Do
+                before = text
+                Thread.Sleep(300)
+                text = Received
+            Loop Until text = before
+            Return text
+        End Get
+    End Property
+
+    Public ReadOnly Property Received As String
         Get
             Return If(File.Exists(LogFile), File.ReadAllText(LogFile, Text.Encoding.GetEncoding(28591)), "")
         End Get

@@ -4,7 +4,8 @@
 '   mono Caliper.exe DEVICE LOG bt         Bluetooth calipers
 '   mono Caliper.exe DEVICE LOG send FILE  sends FILE to the program, then exits
 Module Caliper
-    Private port As IO.FileStream
+    ' Reading and writing go through two streams: a write on a shared stream drops what it had read ahead.
+    Private port, input As IO.FileStream
 
     Private Sub Send(answer As String)
         Dim bytes = Text.Encoding.GetEncoding(28591).GetBytes(answer)
@@ -13,7 +14,8 @@ Module Caliper
     End Sub
 
     Sub Main(args As String())
-        port = New IO.FileStream(args(0), IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite, 1)
+        port = New IO.FileStream(args(0), IO.FileMode.Open, IO.FileAccess.Write, IO.FileShare.ReadWrite, 1)
+        input = New IO.FileStream(args(0), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite, 1)
         If args(2) = "send" Then
             Dim data = IO.File.ReadAllBytes(args(3))
             port.Write(data, 0, data.Length)
@@ -24,7 +26,7 @@ Module Caliper
         Dim line As New Text.StringBuilder()
         Using log As New IO.FileStream(args(1), IO.FileMode.Append, IO.FileAccess.Write, IO.FileShare.ReadWrite)
             Do
-                Dim b = port.ReadByte()
+                Dim b = input.ReadByte()
                 If b < 0 Then Return
                 log.WriteByte(CByte(b))
                 log.Flush()
