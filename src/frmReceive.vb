@@ -28,7 +28,7 @@ Public Class frmReceive
   Private Sub ReceivedText(text As String)
     ' Controls may only be touched on the UI thread. BeginInvoke queues this same method there
     ' without blocking the serial thread.
-    If TextBox1.InvokeRequired Then
+    If Me.InvokeRequired Then
       Dim d = New SetTextCallback(AddressOf ReceivedText)
       Me.BeginInvoke(d, New Object() {text})
     Else

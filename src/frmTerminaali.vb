@@ -152,7 +152,7 @@ ErrHandler:
     ''' the same index in skandit2, then the array is decoded with the system default code page.
     ''' </summary>
     Public Function ConvertBytesToString(ByVal bytes As Byte()) As String
-        Dim skandit() As Byte = {&H8E, &H99, &H8F, &H84, &H94, &H8F}
+        Dim skandit() As Byte = {&H8E, &H99, &H8F, &H84, &H94, &H86}
         Dim skandit2() As Byte = {&HC4, &HD6, &HC5, &HE4, &HF6, &HE5}
 
         For i As Integer = 0 To bytes.Count - 1

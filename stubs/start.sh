@@ -20,8 +20,12 @@ socat pty,rawer,echo=0,link=/dev/ttyUSB3 "pty,rawer,echo=0,link=$run/caliper" &
 socat_pid=$!
 for _ in $(seq 50); do [ -e "$run/caliper" ] && [ -e /dev/ttyUSB3 ] && break; sleep 0.1; done
 ln -sfn /dev/ttyUSB3 "$run/COM3"
+cd "$run"
+HOME=$run/home MONO_IOMAP=all LANG=fi_FI mono "$exe" "$@" &
+program_pid=$!
+trap 'kill $caliper_pid $socat_pid 2>/dev/null' EXIT
+# Calipers that send wait until the Receive window has been started.
+[ "${caliper[0]}" = send ] && read -rp "Press Enter when Receive has started, to send ${caliper[1]}: "
 mono "$repo/stubs/Caliper/bin/Debug/net48/Caliper.exe" "$run/caliper" "$run/caliper.log" "${caliper[@]}" &
 caliper_pid=$!
-trap 'kill $caliper_pid $socat_pid 2>/dev/null' EXIT
-cd "$run"
-HOME=$run/home MONO_IOMAP=all LANG=fi_FI mono "$exe" "$@"
+wait $program_pid

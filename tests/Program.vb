@@ -53,7 +53,7 @@ Friend Module Program
                                        err = ex
                                    End Try
                                End Sub))
-        If err IsNot Nothing Then Throw New Exception("On the UI thread: " & err.Message, err)
+        If err IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(err).Throw()
         Return result
     End Function
 
@@ -144,17 +144,24 @@ End Module
 ''' <summary>The caliper stand-in at the other end of the line that the program sees as COM3.</summary>
 Public Class Caliper
     Implements IDisposable
-    Private ReadOnly socat, caliper As Process
+    Private ReadOnly socat As Process
     Public ReadOnly LogFile As String = Path.Combine(RunFolder, "caliper.log")
 
+    Private caliper As Process
+    Private ReadOnly device As String = Path.Combine(RunFolder, "caliper")
+
+    ''' <summary>Makes the line; with args, starts the stand-in on it at once.</summary>
     Public Sub New(ParamArray args As String())
         File.Delete(LogFile)
-        Dim device = Path.Combine(RunFolder, "caliper")
         socat = Process.Start("socat", "pty,rawer,echo=0,link=/dev/ttyUSB3 pty,rawer,echo=0,link=" & device)
         Dim until = DateTime.Now.AddSeconds(10)
         Do Until File.Exists(device) AndAlso File.Exists("/dev/ttyUSB3") OrElse DateTime.Now > until
             Thread.Sleep(50)
         Loop
+        If args.Length > 0 Then Start(args)
+    End Sub
+
+    Public Sub Start(ParamArray args As String())
         caliper = Process.Start("mono", String.Join(" ", {Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Caliper.exe"), device, LogFile}.Concat(args)))
         Thread.Sleep(500)
     End Sub
@@ -179,7 +186,7 @@ Public Class Caliper
     End Property
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each p In {caliper, socat}
+        For Each p In {caliper, socat}.Where(Function(x) x IsNot Nothing)
             If Not p.HasExited Then p.Kill()
             p.WaitForExit()
         Next
