@@ -9,7 +9,7 @@ Public Class ReceiveTests
         bytes.AddRange({14, &H8E, &H99, &H8F, &H84, &H94, &H86, 15, 17, 18, 20, 13, 10})
         File.WriteAllBytes(data, bytes.ToArray())
         Using line As New Caliper()
-            StartProgram()
+            StartProgram(firstRun:=True)
             OnUi(Sub() Forms.frmStart.btnReceive.PerformClick())
             WaitFor(Function() Forms.frmReceive.cboNopeus.SelectedIndex >= 0)
             Dim receive = OnUi(Function() Forms.frmReceive)

@@ -1,6 +1,7 @@
 Imports Microsoft.Win32
 
 Public Class SettingsTests
+    Implements IDisposable
     Private Const Key = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
 
     Private Function ChooseInSettings(button As String) As String
@@ -48,5 +49,10 @@ Public Class SettingsTests
         Assert.Equal("???", LoadResString(900))
         LSettings.Language = "3"
         Assert.Equal("Fehler", LoadResString(900))
+    End Sub
+
+    ''' <summary>The other tests read English captions.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        StartProgram(firstRun:=True)
     End Sub
 End Class

@@ -7,6 +7,8 @@ Public Class StartTests
         Dim start = StartProgram(firstRun:=True)
         Assert.Empty(Errors)
         Assert.Equal("Receive", OnUi(Function() start.btnReceive.Text))
+        ' No companion program stands beside the test host's folder.
+        Assert.False(OnUi(Function() start.btnOpenFile.Visible))
         Assert.Equal("2", LSettings.Language)
         Assert.Equal("38400", LSettings.LoadingSpeed)
         Dim key = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
