@@ -65,7 +65,7 @@ Public Class LoaderTests
         Dim a = MakeFile("a.hex", "S3"), b = MakeFile("b.hex", "S0"), c = MakeFile("c.hex", ":00")
         Using New Caliper("12345")
             Dim loader = OpenLoader(a & ";" & b)
-            Answer(Function(f) f IsNot loader AndAlso FileDialogAnswer(f, c))
+            Answer(Function(f) FileDialogAnswer(f, c))
             OnUi(Sub() loader.cmdOpen.PerformClick())
             Assert.Equal({c, a, b}, OnUi(Function() loader.cmdPolku.Items.Cast(Of String)().ToArray()))
             OnUi(Sub()

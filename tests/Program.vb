@@ -120,8 +120,14 @@ Friend Module Program
         Return False
     End Function
 
+    ''' <summary>Whether f is the window of a common dialog (file or print dialog).</summary>
+    Public Function IsDialog(f As Form) As Boolean
+        Return f.GetType().Name = "DialogForm"
+    End Function
+
     ''' <summary>Types file into a file dialog's name box and presses Open or Save.</summary>
     Public Function FileDialogAnswer(f As Form, file As String) As Boolean
+        If Not IsDialog(f) Then Return False
         Dim name = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
         If name Is Nothing Then Return False
         name.Text = file

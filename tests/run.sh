@@ -13,4 +13,4 @@ pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_noopt.ppd -E
 lpadmin -d PDF
 export HOME=$tmp/home MONO_REGISTRY_PATH=$tmp/registry MONO_IOMAP=all LANG=fi_FI
-xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test TalvoLin.Tests.vbproj "$@"
+xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test TalvoLin.Tests.vbproj --blame-hang-timeout 5m "$@"
