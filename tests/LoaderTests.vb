@@ -10,10 +10,15 @@ Public Class LoaderTests
         Return file
     End Function
 
-    ''' <summary>An S5 record holding serial, encoded as the file format has it.</summary>
-    Private Shared Function S5(serial As String) As String
+    ''' <summary>text encoded with the program's own puraSuojaus, as the hex file format has it.</summary>
+    Private Shared Function Encode(text As String) As String
         Dim password = CStr(GetType(frmLoader).GetField("PWD", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
-        Return "S5" & OnUi(Function() Forms.frmLoader.puraSuojaus(String.Concat(serial.Select(Function(c) c & "x")), password, True))
+        Return OnUi(Function() Forms.frmLoader.puraSuojaus(text, password, True))
+    End Function
+
+    ''' <summary>An S5 record holding serial.</summary>
+    Private Shared Function S5(serial As String) As String
+        Return "S5" & Encode(String.Concat(serial.Select(Function(c) c & "x")))
     End Function
 
     ''' <summary>Opens the Load window from the start window with history, COM3 picked.</summary>
@@ -28,10 +33,8 @@ Public Class LoaderTests
              End Sub)
         WaitFor(Function() Forms.frmLoader.cmdAsenna.Tag IsNot Nothing)
         Return OnUi(Function()
-                        Dim loader = Forms.frmLoader
-                        Dim ports = loader.cmbSerialPort.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToList()
-                        loader.cmbSerialPort.SelectedIndex = ports.FindIndex(Function(p) p.StartsWith("COM3 "))
-                        Return loader
+                        PickCom3(Forms.frmLoader.cmbSerialPort)
+                        Return Forms.frmLoader
                     End Function)
     End Function
 
@@ -74,10 +77,9 @@ Public Class LoaderTests
                      loader.cmdPolku.SelectedIndex = 1
                      loader.Close()
                  End Sub)
-            Dim key = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
-            Assert.Equal(c & ";" & b & ";", Registry.GetValue(key, "History", Nothing))
-            Assert.Equal({"1", "1", "9600", "3"}, {"LastHex", "LoadMode", "LoadingSpeed", "Port"}.Select(Function(n) CStr(Registry.GetValue(key, n, Nothing))))
-            Assert.Equal(folder, Registry.GetValue(key, "LastPath", Nothing))
+            Assert.Equal(c & ";" & b & ";", Registry.GetValue(SettingsKey, "History", Nothing))
+            Assert.Equal({"1", "1", "9600", "3"}, {"LastHex", "LoadMode", "LoadingSpeed", "Port"}.Select(Function(n) CStr(Registry.GetValue(SettingsKey, n, Nothing))))
+            Assert.Equal(folder, Registry.GetValue(SettingsKey, "LastPath", Nothing))
             loader = OpenLoader(LueAsetukset().History, Sub() LSettings = LueAsetukset())
             Assert.Equal(b, OnUi(Function() loader.cmdPolku.Text))
             Assert.Equal("COM3 /dev/ttyUSB3", OnUi(Function() loader.cmbSerialPort.Text))
@@ -242,10 +244,8 @@ Public Class LoaderTests
 
     <Fact>
     Public Sub HexInfoListsProgramsSerialsLicenceAndParameters()
-        Dim password = CStr(GetType(frmLoader).GetField("PWD", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
-        Dim encode = Function(s As String) OnUi(Function() Forms.frmLoader.puraSuojaus(s, password, True))
         Dim file = MakeFile("info.hex", "S3000001", "SPMAIN", "SV1.2", "SBPROT", "SA3.4", S5("12345"), S5("54321"),
-                            "S6x" & encode("LICENCE1"), "S8" & encode("P1;P2"), "S9030000FC")
+                            "S6x" & Encode("LICENCE1"), "S8" & Encode("P1;P2"), "S9030000FC")
         Dim loader = OpenLoader(file, Sub() LSettings.Info = "1")
         Dim info = AnswerMessage("OK")
         OnUi(Sub() loader.cmdInfo.PerformClick())

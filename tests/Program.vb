@@ -11,6 +11,8 @@ Imports Microsoft.Win32
 ''' </summary>
 Friend Module Program
     Public ReadOnly Errors As New List(Of Exception)
+    ''' <summary>Where the program keeps its settings.</summary>
+    Public Const SettingsKey = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
     Public ReadOnly RunFolder As String = Path.Combine(Path.GetTempPath(), "talvolin-tests-" & Process.GetCurrentProcess().Id)
     Private ReadOnly host As Control = StartUiThread()
 
@@ -85,6 +87,11 @@ Friend Module Program
         WaitFor(Function() Forms.frmStart.lblVersio.Text.StartsWith(LoadResString(206)))
         Return OnUi(Function() Forms.frmStart)
     End Function
+
+    ''' <summary>Picks COM3, the caliper stand-in's line, in a port combo; on the UI thread.</summary>
+    Public Sub PickCom3(ports As ComboBox)
+        ports.SelectedIndex = ports.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToList().FindIndex(Function(p) p.StartsWith("COM3 "))
+    End Sub
 
     ''' <summary>Every 100 ms, hands each open window to answer until it says it has answered.</summary>
     Public Sub Answer(answer As Func(Of Form, Boolean))

@@ -14,8 +14,7 @@ Public Class ReceiveTests
             WaitFor(Function() Forms.frmReceive.cboNopeus.SelectedIndex >= 0)
             Dim receive = OnUi(Function() Forms.frmReceive)
             OnUi(Sub()
-                     Dim ports = receive.Combo1.Items.Cast(Of Object)().Select(Function(i) i.ToString()).ToList()
-                     receive.Combo1.SelectedIndex = ports.FindIndex(Function(p) p.StartsWith("COM3 "))
+                     PickCom3(receive.Combo1)
                      receive.cboNopeus.SelectedItem = "19200"
                      receive.cmdStart.PerformClick()
                  End Sub)
@@ -28,8 +27,7 @@ Public Class ReceiveTests
             Assert.Equal("Status: Stopped", OnUi(Function() receive.lblStatus.Text))
             Assert.False(OnUi(Function() receive.SerialPortReceive.IsOpen))
             OnUi(Sub() receive.Close())
-            Dim key = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
-            Assert.Equal({"19200", "3"}, {Registry.GetValue(key, "ReceiveSpeed", Nothing), Registry.GetValue(key, "Port", Nothing)})
+            Assert.Equal({"19200", "3"}, {Registry.GetValue(SettingsKey, "ReceiveSpeed", Nothing), Registry.GetValue(SettingsKey, "Port", Nothing)})
         End Using
     End Sub
 End Class

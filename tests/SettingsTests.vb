@@ -2,7 +2,6 @@ Imports Microsoft.Win32
 
 Public Class SettingsTests
     Implements IDisposable
-    Private Const Key = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
 
     Private Function ChooseInSettings(button As String) As String
         Dim start = StartProgram(firstRun:=True)
@@ -24,7 +23,7 @@ Public Class SettingsTests
     Public Sub SavedOnYesAndCaptionsFollowTheLanguage()
         Assert.Equal("Save the changes?", ChooseInSettings("Yes"))
         Assert.Equal("Vastaanota", OnUi(Function() Forms.frmStart.btnReceive.Text))
-        Assert.Equal("1", Registry.GetValue(Key, "Language", Nothing))
+        Assert.Equal("1", Registry.GetValue(SettingsKey, "Language", Nothing))
         Dim stored = LueAsetukset()
         Assert.Equal({"1", "TAB", "2"}, {stored.Language, stored.ExcelEM, stored.TWCodepage})
         ' At the next start the stored language is read again.

@@ -11,9 +11,8 @@ Public Class StartTests
         Assert.False(OnUi(Function() start.btnOpenFile.Visible))
         Assert.Equal("2", LSettings.Language)
         Assert.Equal("38400", LSettings.LoadingSpeed)
-        Dim key = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
-        Assert.Equal("0", Registry.GetValue(key, "defaultSettings", Nothing))
-        Assert.Equal("9600", Registry.GetValue(key, "ReceiveSpeed", Nothing))
-        Assert.Equal("*.pdf", Registry.GetValue(key, "Manual", Nothing))
+        Assert.Equal("0", Registry.GetValue(SettingsKey, "defaultSettings", Nothing))
+        Assert.Equal("9600", Registry.GetValue(SettingsKey, "ReceiveSpeed", Nothing))
+        Assert.Equal("*.pdf", Registry.GetValue(SettingsKey, "Manual", Nothing))
     End Sub
 End Class

@@ -2,7 +2,6 @@ Imports System.IO
 Imports Microsoft.Win32
 
 Public Class TerminalTests
-    Private Const Key = "HKEY_CURRENT_USER\SOFTWARE\Lantevan\Loader"
     Private ReadOnly folder As String = Directory.CreateDirectory(Path.Combine(RunFolder, "saved")).FullName
 
     Private Function ShowTerminal(text As String) As frmTerminaali
@@ -21,7 +20,7 @@ Public Class TerminalTests
         Answer(Function(f) FileDialogAnswer(f, file))
         OnUi(Sub() terminal.cmdSave.PerformClick())
         Assert.Equal(Text.Encoding.GetEncoding(1252).GetBytes("Mänty 25" & vbCrLf), IO.File.ReadAllBytes(file))
-        Assert.Equal(folder, Registry.GetValue(Key, "LastSavePath", Nothing))
+        Assert.Equal(folder, Registry.GetValue(SettingsKey, "LastSavePath", Nothing))
     End Sub
 
     <Theory>
@@ -79,6 +78,6 @@ Public Class TerminalTests
         OnUi(Sub() start.OpenFileToolStripMenuItem.PerformClick())
         Assert.Equal("Kuusi 30 ä", OnUi(Function() Forms.frmTerminaali.Text1.Text))
         Assert.True(OnUi(Function() Forms.frmTerminaali.Visible))
-        Assert.Equal(folder, Registry.GetValue(Key, "LastSavePath", Nothing))
+        Assert.Equal(folder, Registry.GetValue(SettingsKey, "LastSavePath", Nothing))
     End Sub
 End Class
