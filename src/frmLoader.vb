@@ -452,6 +452,7 @@ DoAgain:
                 End If
             Next
 
+            cmdPolku.SelectedIndex = -1
             cmdPolku.Items.Insert(0, OpenFileDialog1.FileName)
             cmdPolku.SelectedIndex = 0
 

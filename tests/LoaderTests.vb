@@ -71,6 +71,7 @@ Public Class LoaderTests
             Answer(Function(f) FileDialogAnswer(f, c))
             OnUi(Sub() loader.cmdOpen.PerformClick())
             Assert.Equal({c, a, b}, OnUi(Function() loader.cmdPolku.Items.Cast(Of String)().ToArray()))
+            Assert.Equal("2", OnUi(Function() LSettings.LoadMode))
             OnUi(Sub()
                      loader.cmdPolku.SelectedIndex = 1
                      GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(loader.cmdPolku, {New KeyEventArgs(Keys.Delete)})
