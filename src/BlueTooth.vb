@@ -122,6 +122,7 @@ Public Class Bluetooth
 
     Private Sub GetDeviceNames()
         GetDeviceNamesForWindows7()
+        GetDeviceNamesForWindows8()
     End Sub
 
     ''' <summary>

@@ -18,13 +18,20 @@ Public Class BluetoothTests
             port.SetValue("PortName", "COM7")
         End Using
         Registry.LocalMachine.CreateSubKey(enumKey & "\7&1234&0&445566778899_C00000000").Close()
+        ' Paired, but only under the enumeration key, with its own name.
+        Using sonar = Registry.LocalMachine.CreateSubKey(enumKey & "\7&1234&0&223344556677_C00000000")
+            sonar.SetValue("FriendlyName", "SONAR CALIPER")
+            sonar.CreateSubKey("Device Parameters").SetValue("PortName", "COM8")
+        End Using
         ' Mono keeps key names in lower case, where Windows lists "Device Parameters" as written: a
         ' folder of that name beside Mono's makes the listing Windows' (the addresses are digits only).
-        Dim device = IO.Path.Combine(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "LocalMachine", enumKey.ToLower().Replace("\", "/"), "7&1234&0&112233445566_c00000000")
-        IO.Directory.CreateDirectory(IO.Path.Combine(device, "Device Parameters"))
+        For Each address In {"112233445566", "223344556677"}
+            Dim device = IO.Path.Combine(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "LocalMachine", enumKey.ToLower().Replace("\", "/"), "7&1234&0&" & address & "_c00000000")
+            IO.Directory.CreateDirectory(IO.Path.Combine(device, "Device Parameters"))
+        Next
 
-        Assert.Equal({"BT CALIPER;COM7"}, New Bluetooth().getBluetoothPorts(False))
+        Assert.Equal({"BT CALIPER;COM7", "SONAR CALIPER;COM8"}, New Bluetooth().getBluetoothPorts(False))
         Dim devices = Bluetooth.GetBluetoothDevices().OrderBy(Function(d) d.Name).ToArray()
-        Assert.Equal({"BT CALIPER|COM7|112233445566", "Headset||445566778899"}, devices.Select(Function(d) d.Name & "|" & d.Port & "|" & d.DeviceId))
+        Assert.Equal({"BT CALIPER|COM7|112233445566", "Headset||445566778899", "SONAR CALIPER|COM8|223344556677"}, devices.Select(Function(d) d.Name & "|" & d.Port & "|" & d.DeviceId))
     End Sub
 End Class
