@@ -115,11 +115,11 @@ Module HexToCaliper
                     If inData.Contains(CALIPER_ACK) Then
                         time1 = Now
                         inData = ""
-                        ' Lines whose second character is "0" are skipped. With type 2 every line
-                        ' is sent and the loop exits after one line.
+                        ' Blank lines and lines whose second character is "0" are skipped. With
+                        ' type 2 every line is sent and the loop exits after one line.
                         Do
                                 data = outStream.ReadLine
-                            If data = vbNullString Then
+                            If data Is Nothing Then
                                 stopTransfer = 1
                                 Exit Do
                             End If
@@ -134,7 +134,7 @@ Module HexToCaliper
                             Else
                                 outByte = Mid(data, 2, 1)
                             End If
-                        Loop Until outByte <> "0"
+                        Loop Until outByte <> "0" AndAlso data <> ""
                         If data <> vbNullString And type <> 2 Then
                             ' "5" records are not sent; they only collect serial numbers. Setting
                             ' inData to the acknowledgement makes the next pass read the following
@@ -386,8 +386,10 @@ Module HexToCaliper
                         last = False
                         timer1.Stop()
                         inData = ""
-                        data = outStream.ReadLine
-                        If data = vbNullString Then
+                        Do
+                            data = outStream.ReadLine
+                        Loop While data IsNot Nothing AndAlso data = ""
+                        If data Is Nothing Then
                             stopTransfer = 1
                         Else
                             ' Appended as "*" plus two hex digits, e.g. checksum 3 gives "*03".
@@ -408,6 +410,7 @@ Module HexToCaliper
             End Try
         End If
         hexToBTCaliper = 0  'Return OK
+        outStream.Close()
 
         RemoveHandler sp.DataReceived, AddressOf dataReceivedHandler
         RemoveHandler timer1.Elapsed, AddressOf lahetaTimerEvent
@@ -454,7 +457,7 @@ Module HexToCaliper
         Dim p1() As Integer = {&HC4, &HD6, &HC5, &HE4, &HF6, &HE5}
         Dim p2() As Integer = {&H8E, &H99, &H8F, &H84, &H94, &H86}
         Dim i As Integer = 0
-        Dim bytes As Byte() = System.Text.Encoding.ASCII.GetBytes(s)
+        Dim bytes As Byte() = System.Text.Encoding.GetEncoding(1252).GetBytes(s)
         Dim bus() As Byte = New Byte(0) {}
 
         Array.Resize(bus, bytes.Count)
@@ -529,12 +532,12 @@ Module HexToCaliper
                 Dim filez As String = path & "\" & p
 
                 If IO.File.Exists(filez) Then
-                    Dim inStream As New IO.StreamReader(filez, System.Text.Encoding.GetEncoding("windows-1250"))
+                    Dim inStream As New IO.StreamReader(filez, System.Text.Encoding.GetEncoding(1252))
                     stopTransfer = 0
 
                     Do
                         strDataIn = inStream.ReadLine()
-                        If strDataIn = vbNullString Then
+                        If strDataIn Is Nothing Then
                             stopTransfer = 1
                         Else
                             sp.Write(strDataIn & vbCrLf)
@@ -544,7 +547,7 @@ Module HexToCaliper
                             Application.DoEvents()
                             ' If stopTransfer becomes 2 during DoEvents, the remaining files are
                             ' skipped.
-                            If stopTransfer = 2 Then Exit For
+                            If stopTransfer = 2 Then inStream.Close() : Exit For
                         End If
                     Loop Until stopTransfer > 0
                     inStream.Close()

@@ -169,13 +169,13 @@ Public Class LoaderTests
     <Fact>
     Public Sub RegisterFilesSentInTheirOrder()
         Dim parFolder = Directory.CreateDirectory(Path.Combine(folder, "par")).FullName
-        File.WriteAllText(Path.Combine(parFolder, "TIIMI.PAR"), "1;Tiimi A" & vbCrLf & "2;Tiimi B" & vbCrLf)
-        File.WriteAllText(Path.Combine(parFolder, "PTL.PAR"), "3;Pöllö" & vbCrLf, Text.Encoding.GetEncoding(1250))
+        File.WriteAllText(Path.Combine(parFolder, "TIIMI.PAR"), "1;Tiimi A" & vbCrLf & vbCrLf & "2;Tiimi B" & vbCrLf)
+        File.WriteAllText(Path.Combine(parFolder, "PTL.PAR"), "3;Pöllö" & vbCrLf, Text.Encoding.GetEncoding(1252))
         Using caliper As New Caliper("12345")
             Dim loader = OpenLoader(Path.Combine(parFolder, "PTL.PAR"))
             Assert.Equal("Transfer complete", Load(loader))
             Dim eot = Chr(4)
-            Assert.Equal("1;Tiimi A" & vbCrLf & "2;Tiimi B" & vbCrLf & eot & vbTab & eot & "3;Pöllö" & vbCrLf & eot &
+            Assert.Equal("1;Tiimi A" & vbCrLf & vbCrLf & "2;Tiimi B" & vbCrLf & eot & vbTab & eot & "3;Pöllö" & vbCrLf & eot &
                          String.Concat(Enumerable.Repeat(vbTab & eot, 6)) & eot, caliper.Log)
         End Using
     End Sub
