@@ -119,7 +119,7 @@ ErrHandler:
 
         ' Check to see if more pages are to be printed.
         e.HasMorePages = (stringToPrint.Length > 0)
-
+        iPrintFont.Dispose()
     End Sub
 
     Private Sub cmdPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint.Click
@@ -320,8 +320,8 @@ ErrHandler:
             app.Visible = True
             Console.WriteLine("Quit the Excel application")
         Catch ex As Exception
-            ' Failures go only to the console; the caller and the user get no indication.
             Console.WriteLine("Excel throws the error: {0}", ex.Message)
+            UIErrorBox(LoadResString(508),, ex) 'Tallennus epäonnistui!
         Finally
             ' Explicitly release the references of COM objectes
             ' by using the FinalReleaseComObject method.

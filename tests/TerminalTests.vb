@@ -36,6 +36,15 @@ Public Class TerminalTests
     End Sub
 
     <Fact>
+    Public Sub ExcelWorkbookThatCannotBeSavedIsReported()
+        ShowTerminal("a;b" & vbCrLf)
+        LSettings.ExcelEM = ";"
+        Dim message = AnswerMessage("OK")
+        Assert.Throws(Of ArgumentException)(Sub() OnUi(Sub() frmTerminaali.Excel_Tiedosto(Path.Combine(folder, "missing", "out.xlsx"))))
+        Assert.StartsWith(LoadResString(508), message())
+    End Sub
+
+    <Fact>
     Public Sub PrintsEveryPage()
         Dim lines = Enumerable.Range(1, 150).Select(Function(i) "Rivi " & i)
         Dim terminal = ShowTerminal(String.Join(vbCrLf, lines))
