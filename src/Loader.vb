@@ -437,10 +437,9 @@ Module Loader
                         ' The Description match is case-sensitive, unlike the Name match in
                         ' muodostaSarjaporttiTaulukko.
                         If queryObj("Caption").ToString.Contains("(COM") And queryObj("Description").ToString.Contains(friendlyName) Then
-                            ' Passing "()" splits on both parentheses. A Caption ending in
-                            ' "(COM5)" yields the piece "COM5", and Mid from position 4 returns
-                            ' "5".
-                            Dim stringS() As String = queryObj("Caption").ToString().Split("()")
+                            ' Splits on both parentheses. A Caption ending in "(COM5)" yields the
+                            ' piece "COM5", and Mid from position 4 returns "5".
+                            Dim stringS() As String = queryObj("Caption").ToString().Split("("c, ")"c)
                             Dim n As Integer
                             For n = 0 To stringS.Count - 1
                                 If stringS(n).Contains("COM") Then
@@ -455,7 +454,7 @@ Module Loader
             Next
         Catch err As ManagementException
             MsgBox("VIRHE")
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
         End Try
         ' Empty when no device matches or the query fails.
         Return comPort
@@ -629,11 +628,13 @@ Module Loader
                 Dim OSize As New SizeF()
                 ' Drops one character at a time until the text fits the combo width. An empty
                 ' string measures 0 wide, so the loop stops.
+                Dim g As Graphics = sender.CreateGraphics()
                 Do
-                    OSize = sender.CreateGraphics().MeasureString(s, sender.Font)
+                    OSize = g.MeasureString(s, sender.Font)
                     If OSize.Width <= sender.Width Then Exit Do
                     s = Left(s, Len(s) - 1)
                 Loop
+                g.Dispose()
 
                 sender.Items.Add(s)
                 ' In this mode sarjaPortti is the bare number such as "3", while iTapa 2 compares

@@ -283,7 +283,7 @@ Public Class frmLoader
                     MsgBox(tulos, MsgBoxStyle.Information, "TalvoLin")
 
                 Catch ex As Exception
-
+                    UIErrorBox(hex.Name,, ex)
                 End Try
 
             End If
@@ -503,6 +503,7 @@ Handler:
 
         Dim sr As New IO.StreamReader(filename, gEncoding)
         tiedosto = sr.ReadToEnd()
+        sr.Close()
         rivit = tiedosto.Split("~"c)
         ' The text after the last "~" is never parsed. Each record must begin with an integer
         ' followed by a space, otherwise Substring or the Integer conversion throws.
@@ -762,7 +763,7 @@ Handler:
     End Sub
 
     ''' <summary>
-    ''' Only the first line of the file is examined. An empty file has no s(0) and throws.
+    ''' Only the first line of the file is examined. An empty file counts as one empty line.
     ''' </summary>
     Public Sub tunnistaSaksienMalli(hexFile As String)
         Dim s() As String
@@ -772,7 +773,7 @@ Handler:
             'Tutkitaan ladattava ohjelma
 
             s = File.ReadAllLines(hexFile)
-            r = s(0)
+            r = If(s.Length > 0, s(0), "")
 
             If r.Length > 1 Then
                 If r.Substring(0, 2) = "S4" Or r.Substring(0, 2) = "S3" Then OptionLataus0.Checked = True
