@@ -621,6 +621,7 @@ Module Loader
 
         If iTapa = 0 Or iTapa = 1 Then
 
+            Dim g As Graphics = sender.CreateGraphics()
             For i = 0 To serialports.Count - 1
                 Dim s As String
                 s = serialports(i).com
@@ -628,13 +629,11 @@ Module Loader
                 Dim OSize As New SizeF()
                 ' Drops one character at a time until the text fits the combo width. An empty
                 ' string measures 0 wide, so the loop stops.
-                Dim g As Graphics = sender.CreateGraphics()
                 Do
                     OSize = g.MeasureString(s, sender.Font)
                     If OSize.Width <= sender.Width Then Exit Do
                     s = Left(s, Len(s) - 1)
                 Loop
-                g.Dispose()
 
                 sender.Items.Add(s)
                 ' In this mode sarjaPortti is the bare number such as "3", while iTapa 2 compares
@@ -643,6 +642,7 @@ Module Loader
                     sender.SelectedIndex = i
                 End If
             Next
+            g.Dispose()
             If sender.SelectedIndex < 0 And serialports.Count > 0 Then
                 sender.SelectedIndex = 0
             End If
