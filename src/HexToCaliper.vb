@@ -19,7 +19,7 @@ Module HexToCaliper
     ''' <summary>
     ''' A line feed followed by "-" is the wired calipers' ready signal for the next line.
     ''' </summary>
-    Private Const CALIPER_ACK As String = Chr(10) & "-"
+    Private Const CALIPER_ACK As String = vbLf & "-"
     ''' <summary>
     ''' Standard ASCII ACK, NAK and EOT control codes used by the Bluetooth protocol.
     ''' </summary>
@@ -273,7 +273,7 @@ Module HexToCaliper
             UIErrorBox(Loader.LoadResString(414),, ex)
             stopTransfer = 2
         End Try
-        loadHexToCaliper = 0  'Return OK
+        loadHexToCaliper = Ok
         outStream.Close()
 
         RemoveHandler sp.DataReceived, AddressOf dataReceivedHandler
@@ -395,7 +395,7 @@ Module HexToCaliper
                             ' Appended as "*" plus two hex digits, e.g. checksum 3 gives "*03".
                             cs = Hex(nmeaCheckSum(data))
                             If Len(cs) = 1 Then cs = "0" & cs
-                                data = data & Chr(42) & cs & vbCr
+                                data = data & "*" & cs & vbCr
                                 cp = data
                                 sp.Write(data)
                                 updateProgressBar(b, 1, True)
@@ -409,7 +409,7 @@ Module HexToCaliper
                 UIErrorBox(Loader.LoadResString(414),, ex)
             End Try
         End If
-        hexToBTCaliper = 0  'Return OK
+        hexToBTCaliper = Ok
         outStream.Close()
 
         RemoveHandler sp.DataReceived, AddressOf dataReceivedHandler

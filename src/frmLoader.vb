@@ -88,7 +88,7 @@ Public Class frmLoader
     End Sub
 
     Private Sub SetHeaders()
-        Me.Text = "TalvoLin"
+        Me.Text = PROGRAM_NAME_TEXT
 
         Label4.Text = LoadResString(300)
         Frame3.Text = LoadResString(301)
@@ -280,7 +280,7 @@ Public Class frmLoader
                     End If
 
                     tulos += vbCrLf
-                    MsgBox(tulos, MsgBoxStyle.Information, "TalvoLin")
+                    MsgBox(tulos, MsgBoxStyle.Information, PROGRAM_NAME_TEXT)
 
                 Catch ex As Exception
                     UIErrorBox(hex.Name,, ex)
@@ -869,7 +869,7 @@ Handler:
         sr.Close()
         sp.Close()
         setProgressBar(b, 0, True)
-        sendTXTFile = 0
+        sendTXTFile = Ok
 
     End Function
 

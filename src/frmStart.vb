@@ -46,7 +46,7 @@ Public Class frmStart
         ' built.
         start = True
         stopTransfer = 0
-        Text = "TalvoLin"
+        Text = PROGRAM_NAME_TEXT
         createOpenWith()
         LSettings = LueAsetukset(0)
         If LSettings.SettingsForm = "0" Then
@@ -77,7 +77,7 @@ Public Class frmStart
 
         On Error GoTo VirheKasittely
 
-        For i = 1 To 20
+        For i = 1 To MAXOHJE
             OhjeV(i).Nimi = ""
             OhjeV(i).Tiedosto = ""
         Next

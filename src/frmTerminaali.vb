@@ -222,7 +222,7 @@ ErrHandler:
             Dim teksti As String
             ' Shared, so it reads the default form instance, not the caller. The appended CR ends
             ' the last line; Trim strips only spaces, so the CR survives.
-            teksti = My.Forms.frmTerminaali.Text1.Text & Chr(13)
+            teksti = My.Forms.frmTerminaali.Text1.Text & vbCr
             Dim riviNro As Integer = 1
             teksti = Trim(teksti)
             Dim sarakeNro As Integer
