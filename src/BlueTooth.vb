@@ -20,7 +20,7 @@ Public Class Bluetooth
     ''' identical strings.
     ''' </summary>
     Private ReadOnly _devices As Dictionary(Of String, BluetoothDevice)
-    Public Shared stopWatch As New [Stopwatch]()
+    Public Shared stopWatch As New Stopwatch()
 
     Public Sub New()
         _devices = New Dictionary(Of String, BluetoothDevice)
@@ -98,7 +98,7 @@ Public Class Bluetooth
                                 Continue For
                             End If
 
-                            Dim deviceInfo = New BluetoothDevice()
+                            Dim deviceInfo As BluetoothDevice = Nothing
                             ' The first name seen for an address is kept; later differing names
                             ' are only logged.
                             If Not _devices.TryGetValue(id, deviceInfo) Then
@@ -147,7 +147,7 @@ Public Class Bluetooth
                                 Continue For
                             End If
 
-                            Dim deviceInfo = New BluetoothDevice()
+                            Dim deviceInfo As BluetoothDevice = Nothing
                             Dim id = GetBluetoothDeviceId(device)
                             If String.IsNullOrEmpty(id) Then
                                 Continue For
@@ -193,7 +193,7 @@ Public Class Bluetooth
                                 Continue For
                             End If
 
-                            Dim deviceInfo = New BluetoothDevice()
+                            Dim deviceInfo As BluetoothDevice = Nothing
                             Dim id = GetDeviceId(device)
                             ' Entries with this placeholder address are skipped without logging.
                             If id = NullDeviceId Then
@@ -242,7 +242,7 @@ Public Class Bluetooth
         Dim index = value.IndexOf("}")
         If index > 0 Then
             Dim guid = value.Substring(0, index)
-            If Not guid.Length <> 39 Then
+            If guid.Length = 39 Then
                 Verbose("GetDeviceGuid: returns {0}", guid)
                 Return guid
             End If
@@ -254,7 +254,7 @@ Public Class Bluetooth
     ''' Takes the part before the first '_' and returns its last '&amp;' piece; for example,
     ''' "X&amp;Y&amp;112233445566_Z" gives "112233445566". With no '_' it returns "".
     ''' </summary>
-    Private Shared Function GetDeviceId(value As [String]) As [String]
+    Private Shared Function GetDeviceId(value As String) As String
         Dim parts = value.Split(New String() {"_"c}, StringSplitOptions.None)
         If parts.Length <= 1 Then
             Verbose("GetDeviceName: name parse error on {0}", value)

@@ -229,9 +229,9 @@ Module HexToCaliper
                                             Dim Arvo As Integer() = New Integer(5) {}
                                             Arvo(0) = Asc(vastaus.Chars(0))
                                             Arvo(1) = Asc(vastaus.Chars(2)) - 20
-                                            Arvo(2) = Asc((vastaus.Chars(4))) - 27
-                                            Arvo(3) = Asc((vastaus.Chars(5)))
-                                            Arvo(4) = Asc((vastaus.Chars(6))) - 59
+                                            Arvo(2) = Asc(vastaus.Chars(4)) - 27
+                                            Arvo(3) = Asc(vastaus.Chars(5))
+                                            Arvo(4) = Asc(vastaus.Chars(6)) - 59
                                             vastaus = Chr(Arvo(0)) & Chr(Arvo(1)) & Chr(Arvo(2)) & Chr(Arvo(3)) & Chr(Arvo(4))
                                             If LSettings.serviceMode = "1" Then frmLoader.Label2.Text = vastaus
                                             ' The calipers are accepted only if their serial was

@@ -855,7 +855,7 @@ Handler:
                         Else
                             rivinPituus = 1
                         End If
-                        updateProgressBar(b, CType(rivinPituus, Long), True)
+                        updateProgressBar(b, rivinPituus, True)
                     End If
                 End If
             Loop While stopTransfer = 0

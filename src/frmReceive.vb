@@ -10,16 +10,10 @@ Public Class frmReceive
   ''' buffered when the event fires, so one line of device text can arrive over several calls.
   ''' </summary>
   Private Sub SerialPortReceive_DataReceived(sender As Object, e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SerialPortReceive.DataReceived
-    Dim text As String
-    text = ""
-    Dim readBuffer As Byte()
-    ReDim readBuffer(0)
-    Dim bytes As Integer
-    bytes = SerialPortReceive.BytesToRead
-    Array.Resize(readBuffer, bytes)
-    Dim readBytes = SerialPortReceive.Read(readBuffer, 0, bytes)
-    text = frmTerminaali.ConvertBytesToString(readBuffer)
-    ReceivedText(text)
+    Dim bytes As Integer = SerialPortReceive.BytesToRead
+    Dim readBuffer(bytes - 1) As Byte
+    SerialPortReceive.Read(readBuffer, 0, bytes)
+    ReceivedText(frmTerminaali.ConvertBytesToString(readBuffer))
 
   End Sub
 

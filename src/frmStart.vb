@@ -118,8 +118,7 @@ VirheKasittely:
 
     Private Sub ManualClick(sender As Object, e As EventArgs)
         If Not start Then
-            Dim i As New ToolStripMenuItem
-            i = sender
+            Dim i As ToolStripMenuItem = sender
             On Error GoTo VirheKasittely
 
             Dim file As String = OhjeV(i.Tag).Nimi
