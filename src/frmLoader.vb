@@ -471,20 +471,20 @@ Handler:
     End Sub
 
     Private Sub OptionLataus_CheckedChanged(sender As Object, e As EventArgs) Handles OptionLataus1.CheckedChanged, OptionLataus2.CheckedChanged, OptionLataus3.CheckedChanged, OptionLataus0.CheckedChanged, OptionLataus4.CheckedChanged
-        Dim comboIndex As Integer = 0
+        Dim mode As Integer = 0
         ' Tag must be an integer string from 0 to 4. Mode 4 uses 115200 baud, mode 0 uses 38400,
         ' and modes 1-3 use 9600.
         LSettings.LoadMode = CType(sender, RadioButton).Tag.ToString()
-        comboIndex = CType(CType(sender, RadioButton).Tag, Integer)
-        If comboIndex = 4 Then
+        mode = CType(CType(sender, RadioButton).Tag, Integer)
+        If mode = 4 Then
             LSettings.LoadingSpeed = "115200"
             Frame3.Text = LoadResString(301)
         End If
-        If comboIndex = 0 Then
+        If mode = 0 Then
             LSettings.LoadingSpeed = "38400"
             Frame3.Text = LoadResString(301)
         End If
-        If comboIndex = 1 Or comboIndex = 2 Or comboIndex = 3 Then
+        If mode = 1 Or mode = 2 Or mode = 3 Then
             LSettings.LoadingSpeed = "9600"
             Frame3.Text = LoadResString(301)
         End If

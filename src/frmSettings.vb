@@ -1,7 +1,7 @@
 Public Class frmSettings
 
 
-    Public Sub setHeadears()
+    Public Sub setHeaders()
         Me.Text = LoadResString(101) 'Asetukset
         Frame1.Text = LoadResString(102) ' Exceltiedoston erotin
         Frame2.Text = LoadResString(103) ' Kvitti tulostus
@@ -106,8 +106,8 @@ Public Class frmSettings
         End If
     End Sub
 
-    Public Sub frmLSettings_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
-        setHeadears()
+    Public Sub frmSettings_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        setHeaders()
         SetSettings()
         Command1.Select()
     End Sub
