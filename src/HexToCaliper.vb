@@ -545,12 +545,12 @@ Module HexToCaliper
                             ' above.
                             updateProgressBar(b, strDataIn.Length + 2, True)
                             Application.DoEvents()
-                            ' If stopTransfer becomes 2 during DoEvents, the remaining files are
-                            ' skipped.
-                            If stopTransfer = 2 Then inStream.Close() : Exit For
                         End If
                     Loop Until stopTransfer > 0
                     inStream.Close()
+                    ' If stopTransfer becomes 2 during DoEvents, the remaining files are
+                    ' skipped.
+                    If stopTransfer = 2 Then Exit For
                 Else
                     sp.Write(vbTab)
                 End If
